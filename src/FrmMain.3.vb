@@ -122,7 +122,7 @@ Partial Public Class FrmMain
         ' In debug mode the command is only shown and logged, and nothing goes out. The caller
         ' sees 0 as if the send succeeded.
         If G_Debug > 0 Then
-            s = "送信[" & strCmd & "]" & vbCrLf & DoRetMyComInf() & vbCrLf & "G_TCP(0=TCPIP/1=Serial)=" & G_TCP.ToString & vbCrLf & "Loc_strPLCCMD:" & Loc_strPLCCMD
+            s = "送信[" & strCmd & "]" & vbCrLf & DoRetCurrentCommSet4Disp() & vbCrLf & "G_TCP(0=TCPIP/1=Serial)=" & G_TCP.ToString & vbCrLf & "Loc_strPLCCMD:" & Loc_strPLCCMD
             KSPWrite_Logging(G_MyLOGLevelNow, 1, s)
             MsgBox(s, MsgBoxStyle.OkOnly, Me.Text)
             Return 0

@@ -169,4 +169,138 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
+    Private Sub Init()
+        G_MyPath = KSPMyAppDir()
+        KSPLoggingInit()
+        DoInitLicenseProc()
+    End Sub
+
+    Private Sub DoAssignTextBox()
+        txtReadReg = New TextBox() {txtData001, txtData002, txtData003, txtData004, txtData005, txtData006, txtData007, txtData008, _
+                                    txtData009, txtData010, txtData011, txtData012, txtData013, txtData014, txtData015, txtData016, _
+                                    txtData017, txtData018, txtData019, txtData020, txtData021, txtData022, txtData023, txtData024, _
+                                    txtData025, txtData026, txtData027, txtData028, txtData029, txtData030, txtData031, txtData032}
+        txtWritReg = New TextBox() {txtData101, txtData102, txtData103, txtData104, txtData105, txtData106, txtData107, txtData108, _
+                                    txtData109, txtData110, txtData111, txtData112, txtData113, txtData114, txtData115, txtData116}
+    End Sub
+
+    Private Sub DoInitScreen()
+        Me.BackColor = Loc_FrmBackColor
+        Panel1.BackColor = Loc_Pn1BackColor
+        Panel2.BackColor = Loc_Pn2BackColor
+        Panel3.BackColor = Loc_Pn3BackColor
+        ListBox1.BackColor = Loc_ls1BackColor
+        ListBox2.BackColor = Loc_ls2BackColor
+
+        txtIPAddress.Text = G_PLC_IPADR
+        txtPortNo2.Text = G_CLient1PortNo.ToString()
+
+        DoDispReadWriteRegisterInf_ByEachProtocol()
+
+        With G_DispDeviceDef(G_PROTOCOLSelect + 1)
+            For intCnt As Integer = 1 To GC_PLCMEMR_NUM
+                txtReadReg(intCnt - 1).Text = .intPLCMEMRD_Data(intCnt).ToString()
+            Next
+        End With
+        DoSetFromGlobalVarToForm_WRITREG()
+
+        ' The register fields stay locked until 表示レジスタ設定 is checked.
+        DoControlEnableDisable2(False)
+
+        DoDispTitle()
+    End Sub
+
+    Private Sub DoDispTitle()
+        Me.Text = DoMakeLicenseInfForTitleBar(Loc_MyFormTitle, GC_VerNo, KSP_MACADR.KSPDoRetSelectedMACADR(0), G_PLC_IPADR, G_CLient1PortNo, G_ConnectRS232C_Port, G_RS232CBaudRate)
+    End Sub
+
+    ''' <summary>
+    ''' Copies the IP, both register settings and the 32 read values into the globals of the
+    ''' current protocol and into the KEYENCE registers. The write values are not copied: they only
+    ''' show what the PLC side wrote.
+    ''' </summary>
+    Private Sub DoSetFromFormToGlobalVar()
+        G_PLC_IPADR = txtIPAddress.Text.Trim()
+
+        With G_DispDeviceDef(G_PROTOCOLSelect + 1)
+            .sDevRD = txtReadRegister.Text.Trim()
+            .intStartDevNoRD = CInt(Val(txtStartAdr.Text))
+            .sDevWR = txtWriteRegister.Text.Trim()
+            .intStartDevNoWR = CInt(Val(txtStartAdr2.Text))
+            For intCnt As Integer = 1 To GC_PLCMEMR_NUM
+                .intPLCMEMRD_Data(intCnt) = CInt(Val(txtReadReg(intCnt - 1).Text))
+            Next
+        End With
+
+        G_KeyenceRDRegisterSHU = txtReadRegister.Text.Trim()
+        G_KeyenceRDRegisterTopAdr = CInt(Val(txtStartAdr.Text))
+        For intCnt As Integer = 1 To GC_KEYENCE_RDREGCnt
+            G_KeyenceRDRegister(intCnt) = CInt(Val(txtReadReg(intCnt - 1).Text))
+        Next
+        G_KeyenceWRRegisterSHU = txtWriteRegister.Text.Trim()
+        G_KeyenceWRRegisterTopAdr = CInt(Val(txtStartAdr2.Text))
+    End Sub
+
+    Public Sub DoSetFromGlobalVarToForm_WRITREG()
+        For intCnt As Integer = 1 To GC_PLCMEMW_NUM
+            If G_PROTOCOLSelect = GC_KYPROTOCOL_KEYENCE Then
+                txtWritReg(intCnt - 1).Text = G_KeyenceWRRegister(intCnt).ToString()
+            Else
+                txtWritReg(intCnt - 1).Text = G_DispDeviceDef(G_PROTOCOLSelect + 1).intPLCMEMWR_Data(intCnt).ToString()
+            End If
+        Next
+    End Sub
+
+    '自動データの行 G_DataAutoUpdateFlg（0のときは1行目）を読込レジスタに表示
+    Private Sub DoSetScreenReadRegister_ByAutoData()
+        Dim intRow As Integer = G_DataAutoUpdateFlg
+        If intRow = 0 Then intRow = 1
+
+        For intCnt As Integer = 1 To GC_PLCMEMR_NUM
+            txtReadReg(intCnt - 1).Text = G_AutoData(intRow, intCnt).ToString()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' -S super user, -R remote mode, -D debug, -C followed by the command to send; other
+    ''' arguments are ignored. Returns 1 when a command was given, else 0; only such a run is a
+    ''' command-line run that ends after its send.
+    ''' </summary>
+    Private Function DoAnalyzeParameter() As Integer
+        Dim nRet As Integer = 0
+        Dim intCnt As Integer = 1
+
+        While intCnt <= KSD_CmdCnt
+            Select Case KSD_Cmd(intCnt).ToUpper()
+                Case "-S"
+                    G_SuperUser = GC_SUPER_USER
+                Case "-R"
+                    Loc_RemoteMode = 1
+                Case "-D"
+                    G_Debug = 1
+                Case "-C"
+                    If intCnt < KSD_CmdCnt Then
+                        intCnt = intCnt + 1
+                        cmbSendData.Text = KSD_Cmd(intCnt)
+                        nRet = 1
+                    End If
+            End Select
+            intCnt = intCnt + 1
+        End While
+
+        Loc_CommandMode = nRet
+        Return nRet
+    End Function
+
+    'UDPで受けたコマンドを送信
+    Private Sub DoAnalyzeParameterEXT()
+        Dim sCMD As String
+
+        sCMD = KSPUDP_GetRecvData()
+        While sCMD <> ""
+            DoSendCMD(sCMD)
+            sCMD = KSPUDP_GetRecvData()
+        End While
+    End Sub
+
 End Class

@@ -1,5 +1,15 @@
 Module KSPGETFIELDCOMMON
 
+    'カンマ区切りの次の項目
+    Public Function KspGetField(ByRef Loc As Integer, ByVal lin As String) As String
+        Return KspGetField_byDELIM(Loc, lin, ",")
+    End Function
+
+    'スペース区切りの次の項目
+    Public Function KspGetField_Space(ByRef Loc As Integer, ByVal lin As String) As String
+        Return KspGetField_byDELIM(Loc, lin, " ")
+    End Function
+
     Public Function KspGetField_byDELIM(ByRef Loc As Integer, ByVal lin As String, ByVal sDELIM As String) As String
         '10.07.31 intialize
 

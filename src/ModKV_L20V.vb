@@ -179,7 +179,7 @@ Module ModKV_L20V
                 sAns = DoKeyenceGetRegister(Loc_Reg, Loc_DevNo, Loc_DataFmtNo, 1)
                 If sRDSCnt > 1 Then
                     For J = 2 To sRDSCnt
-                        sAns = sAns & " " & DoKeyenceGetRegister(Loc_Reg, Loc_DevNo, Loc_DataFmtNo, 1)
+                        sAns = sAns & " " & DoKeyenceGetRegister(Loc_Reg, Loc_DevNo + (J - 1) * DoKeyenceDevNoStep(Loc_DataFmtNo), Loc_DataFmtNo, 1)
                     Next J
                 End If
             Case 15 '"WR"
@@ -193,7 +193,7 @@ Module ModKV_L20V
                 If iCnt > 0 Then
                     For J = 1 To iCnt
                         Dim sval As String = KspGetField_Space(bpntr, sCMDAll)
-                        Call DoKeyenceSetRegister(Loc_Reg, Loc_DevNo, Loc_DataFmtNo, 2, sval)
+                        Call DoKeyenceSetRegister(Loc_Reg, Loc_DevNo + (J - 1) * DoKeyenceDevNoStep(Loc_DataFmtNo), Loc_DataFmtNo, 2, sval)
                     Next J
                 End If
                 sAns = "OK"
@@ -215,6 +215,12 @@ Module ModKV_L20V
                 sAns = "OK" '非対応シテミヨッカナァ
         End Select
         Return sAns
+    End Function
+
+    '連続読出し／書込みでの次のデバイス番号までの数（D,L形式は2ワード）
+    Private Function DoKeyenceDevNoStep(ByVal intDevFmtNo As Integer) As Integer
+        If intDevFmtNo = 3 Or intDevFmtNo = 4 Then Return 2
+        Return 1
     End Function
 
     'Keyenceへはリード(RD)２Byte固定(60000～90000番台はリード(RD)連続３Byte)

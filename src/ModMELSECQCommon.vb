@@ -222,13 +222,14 @@ Module ModMELSECQCommon
         ' An unknown byte, or a mark missing from the MELSEC list such as "SM" or "L", resolves to
         ' &H4420.
         iDevCode = DoCnvRcvDevCode2DeviceCode(bytReceiveBuffer(intCH))
-        intCH = 7
+        intCH = 19
         intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intCH)
         ' Caps the reply at 1024 words.
         If (intNum > 1024) Then intNum = 1024
-        ' The reply starts with the word count, low byte first (3 gives "0300"), then "0000". Each
-        ' word follows as four hex characters.
-        rtnVal = rtnVal & DoRetHex4LittleEndian(intNum)
+        ' The reply starts with the length field, the end code plus two bytes a word, low byte
+        ' first (3 words give 8, "0800"), then the end code "0000". Each word follows as four hex
+        ' characters.
+        rtnVal = rtnVal & DoRetHex4LittleEndian(2 + 2 * intNum)
         rtnVal = rtnVal & "0000"
         For i = 1 To intNum
             rtnVal = rtnVal & DoRetPLC1Word(iDevCode, intAdr + i - 1)
@@ -265,8 +266,12 @@ Module ModMELSECQCommon
         '''     A800
         '''     (3)デバイス点数（dd,dd）
         '''     01 00
+        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, 15)
+        iDevCode = DoCnvRcvDevCode2DeviceCode(bytReceiveBuffer(18))
+        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 19)
+        ' The data words follow the point count, from offset 21.
         For i = 1 To intNum
-            intData = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intAdr + i - 1)
+            intData = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 21 + (i - 1) * 2)
             DoSetPLC1Word(iDevCode, intAdr + i - 1, intData)
         Next
     End Sub
@@ -318,8 +323,9 @@ Module ModMELSECQCommon
         iDevCode = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
         intch = 10
         intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
+        ' The data words follow the 12-byte header.
         For i = 1 To intNum
-            intData = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intAdr + i - 1)
+            intData = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 12 + (i - 1) * 2)
             DoSetPLC1Word(iDevCode, intAdr + i - 1, intData)
         Next
     End Sub

@@ -9,11 +9,11 @@ Module ModNTTLAB
         Dim ssDEV As String
         ssDEV = ""
         ' Reads 800 words of B starting at address 512.
-        ssDEV = DoCALTEVEXRetPLCComand_ReadDevice("B", G_CALTEVEX_PLCBADR_START, G_CALTEVEX_PLCBLEN)
+        ssDEV = DoRetPLCComand_ReadDevice("B", G_CALTEVEX_PLCBADR_START, G_CALTEVEX_PLCBLEN)
         Return ssDEV
     End Function
 
-    Public Function DoCALTEVEXRetPLCComand_ReadDevice(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intReadLen As Integer) As String
+    Public Function DoRetPLCComand_ReadDevice(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intReadLen As Integer) As String
         Dim sCMD As String
         Dim sDATA As String
         Dim strDevNo As String
@@ -30,7 +30,7 @@ Module ModNTTLAB
         Return sCMD
     End Function
 
-    Public Function DoCALTEVEXRetPLCComand_Write(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intDataNum As Integer, ByRef intData() As Integer) As String
+    Public Function DoRetPLCComand_Write(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intDataNum As Integer, ByRef intData() As Integer) As String
         Dim sCMD As String
         Dim i As Integer
         Dim sDATA As String
@@ -49,6 +49,26 @@ Module ModNTTLAB
             sCMD = sCMD & DoRetHex4LittleEndian(intData(i))
 
         Next
+        Return sCMD
+    End Function
+
+    'ビット単位の一括読出し（サブコマンド0100）
+    Public Function DoRetPLCComand_BitReadDevice(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intReadLen As Integer) As String
+        Dim sCMD As String
+        sCMD = DoRetHEAD() & "00FFFF03000C00010001040100" & _
+                               DoRetBINMODEPLCDATA_1WORD(DoRetHex4(intAdr)) & "00" & _
+                               DoRetPLCDeviceCode_BinHex(sKIGOU) & DoRetHex4LittleEndian(intReadLen)
+        Return sCMD
+    End Function
+
+    'ビット単位の一括書込み（サブコマンド0100）1点 ON="10" OFF="00"
+    Public Function DoRetPLCComand_BitWrite(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intONOFF As Integer) As String
+        Dim sCMD As String
+        Dim sDATA As String = "00"
+        If intONOFF <> 0 Then sDATA = "10"
+        sCMD = DoRetHEAD() & "00FFFF0300" & DoRetHex4LittleEndian(12 + 1) & "100001140100" & _
+                               DoRetBINMODEPLCDATA_1WORD(DoRetHex4(intAdr)) & "00" & _
+                               DoRetPLCDeviceCode_BinHex(sKIGOU) & DoRetHex4LittleEndian(1) & sDATA
         Return sCMD
     End Function
 

@@ -42,6 +42,7 @@ Module ModPLCMessageProc
             strWork = ModKV_L20V.DoKeyencePhase1Byt(bytReceiveBuffer(intCnt - 1))
 
             If (strWork <> "") Then
+                FrmMain.DoSetFromGlobalVarToForm_WRITREG()
                 Return strWork & vbCrLf
             End If
         Next

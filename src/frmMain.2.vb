@@ -12,7 +12,7 @@ Partial Public Class FrmMain
     '***********************************
     'メニュー　ファイル　項目　開く
     '***********************************
-    Private Sub 基本設定ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 基本設定ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 基本設定ToolStripMenuItem.Click
         Dim nRet As Integer
 
         ' A non-zero license check result blocks the settings dialog.
@@ -71,7 +71,7 @@ Partial Public Class FrmMain
     '***********************************
     '自動データの取込
     '***********************************
-    Private Sub データ自動モードToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub データ自動モードToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles データ自動モードToolStripMenuItem.Click
         ' Auto mode can only be turned on once rows have been loaded, and it starts at row 1.
         If G_DataAutoUpdateFlg = 0 Then
             If G_AutoDataCnt < 1 Then
@@ -91,6 +91,31 @@ Partial Public Class FrmMain
     '***********************************
     Private Sub 終了XToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 終了XToolStripMenuItem.Click
         Me.Close()
+    End Sub
+
+    '***********************************
+    '表示レジスタ設定
+    '***********************************
+    Private Sub 表示レジスタ設定ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 表示レジスタ設定ToolStripMenuItem.Click
+        ' Checked unlocks the register fields; unchecking locks them and saves what was typed.
+        表示レジスタ設定ToolStripMenuItem.Checked = Not 表示レジスタ設定ToolStripMenuItem.Checked
+        If 表示レジスタ設定ToolStripMenuItem.Checked Then
+            DoControlEnableDisable2(True)
+            Exit Sub
+        End If
+
+        DoControlEnableDisable2(False)
+        DoSetFromFormToGlobalVar()
+        DoWriteDispDeviceInf()
+        DoDispReadWriteRegisterInf_ByEachProtocol()
+        DoSetSendStringCombo()
+    End Sub
+
+    '***********************************
+    'キーエンスコマンド送信
+    '***********************************
+    Private Sub キーエンスコマンド送信ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles キーエンスコマンド送信ToolStripMenuItem.Click
+        FrmKeyenceSndCmd.Show()
     End Sub
 
     Private Sub FrmMain_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
@@ -193,7 +218,7 @@ Partial Public Class FrmMain
         TCPListen_Close1()
     End Sub
 
-    Private Sub btnOneShot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOneShot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOneShot.Click
 
         Dim nPos As Integer
         Dim sMsg As String
@@ -373,7 +398,7 @@ Partial Public Class FrmMain
 
 #Region "ONE TIME"
 
-    Private Sub tmrOneTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tmrOneTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrOneTime.Tick
         Dim nRet As Integer
 
         ' Disabled first so this startup step runs only once.
@@ -416,7 +441,7 @@ Partial Public Class FrmMain
 
 #Region "RS CaptureDISP"
 
-    Private Sub tmrRSDISP_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tmrRSDISP_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrRSDISP.Tick
 
         ' Nothing is raised while the previous event is still being handled, so at most one is
         ' pending.
@@ -431,7 +456,7 @@ Partial Public Class FrmMain
     ''' handler does the work, and clearing the text fires the handler again, which returns at the
     ''' empty check. Any other value is cleared without doing any work.
     ''' </summary>
-    Private Sub txtEventRS_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtEventRS_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtEventRS.TextChanged
         Dim sMsg As String
 
         If (txtEventRS.Text = "") Then Exit Sub
@@ -449,6 +474,8 @@ Partial Public Class FrmMain
         If (DoRetQueueCnt1() > 0) Then
             sMsg = DoGetQueue1()
             DoDispText(sMsg)
+            ' A KEYENCE write received on the serial port shows in the write registers.
+            DoSetFromGlobalVarToForm_WRITREG()
         End If
 
         txtEventRS.Text = ""
@@ -458,7 +485,7 @@ Partial Public Class FrmMain
 #End Region
 
 #Region "NOW"
-    Private Sub tmrNow_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrNow_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrNow.Tick
         DoDispNowTime()
     End Sub
 #End Region
@@ -522,7 +549,7 @@ Partial Public Class FrmMain
 
 #Region "REMOTE"
 
-    Private Sub tmrREMOTE_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrREMOTE_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrREMOTE.Tick
         DoAnalyzeParameterEXT()
     End Sub
 
@@ -636,8 +663,13 @@ Partial Public Class FrmMain
                         End If
                         sResPLCData = DoProcPLCMsg1(bytResBuffer, nReadCnt)
 
+                        ' KEYENCE replies are text; the MELSEC replies are hex of binary frames.
                         If (sResPLCData.Length > 0) Then
-                            TCPListen_Send1_ByteByHex(sResPLCData)
+                            If (G_PROTOCOLSelect = GC_KYPROTOCOL_KEYENCE) Then
+                                TCPListen_Send1(sResPLCData)
+                            Else
+                                TCPListen_Send1_ByteByHex(sResPLCData)
+                            End If
                         End If
 
                     End If
@@ -1018,7 +1050,7 @@ Partial Public Class FrmMain
     ''' SerialPort raises DataReceived on a worker thread, so received bytes go into the RS queue
     ''' here and tmrRSDISP shows them on the UI thread.
     ''' </summary>
-    Private Sub SerialPort1_DataReceived(ByVal sender As System.Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs)
+    Private Sub SerialPort1_DataReceived(ByVal sender As System.Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived
         Dim sPLCData As String
 
         Dim nRecvLen As Integer

@@ -1,0 +1,70 @@
+' Test helper: runs the program's main form as the program makes it (its My.Forms default
+' instance, shown), each test on a thread of its own, since a default instance belongs to the
+' thread that made it.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Module Ui
+
+    Public ReadOnly AppDir As String = KSPBAS1.KSPMyAppDir()
+
+    Public Sub Run(ByVal body As Action)
+        Dim exFail As Exception = Nothing
+        Dim th As New Threading.Thread(Sub()
+                                           Try
+                                               body()
+                                           Catch ex As Exception
+                                               exFail = ex
+                                           End Try
+                                       End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA)
+        th.Start()
+        th.Join()
+        If exFail IsNot Nothing Then Throw New Exception(exFail.ToString())
+    End Sub
+
+    ' Pumps the form's messages until the condition holds; False after the timeout.
+    Public Function WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal intMSec As Integer = 8000) As Boolean
+        Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        While sw.ElapsedMilliseconds < intMSec
+            Application.DoEvents()
+            If cond() Then Return True
+            Threading.Thread.Sleep(10)
+        End While
+        Return False
+    End Function
+
+    Public Sub Pump(ByVal intMSec As Integer)
+        WaitFor(Function() False, intMSec)
+    End Sub
+
+    ' SIMULATION.INI as the settings dialog writes it: protocol, TCP/IP, listen port and PLC address.
+    Public Sub WriteSimulationIni(ByVal intProtocol As Integer, ByVal intPort As Integer, Optional ByVal sPlcIp As String = "127.0.0.1")
+        IO.File.WriteAllText(IO.Path.Combine(AppDir, "SIMULATION.INI"), _
+            "[PROTOCOLSELECT]" & vbLf & "PROTOCOL=" & intProtocol & vbLf & "[TCP/IP-COM]" & vbLf & "COMSELECT=0" & vbLf & _
+            "[TCP/IP]" & vbLf & "LISTENPORT=" & intPort & vbLf & "PLCIPADR=" & sPlcIp & vbLf)
+    End Sub
+
+    ' Starts the main window with these settings and waits for its start-up step (the send list).
+    Public Function StartMain(ByVal intProtocol As Integer, ByVal intPort As Integer) As FrmMain
+        IO.File.Copy(IO.Path.Combine(AppDir, "..", "..", "..", "..", "src", "DEFAULTDEVICE.INI"), IO.Path.Combine(AppDir, "DEFAULTDEVICE.INI"), True)
+        WriteSimulationIni(intProtocol, intPort)
+        Dim frm As FrmMain = Global.MILATIX.My.MyProject.Forms.FrmMain
+        frm.Show()
+        Assert.True(WaitFor(Function() frm.cmbSendData.Items.Count > 0), "start-up step did not run")
+        Return frm
+    End Function
+
+    Public Sub CloseMain(ByVal frm As FrmMain)
+        frm.Close()
+        Pump(100)
+    End Sub
+
+    ' The lines shown in both log lists.
+    Public Function Shown(ByVal frm As FrmMain) As String
+        Dim sb As New Text.StringBuilder()
+        For Each o As Object In frm.ListBox1.Items : sb.AppendLine(o.ToString()) : Next
+        For Each o As Object In frm.ListBox2.Items : sb.AppendLine(o.ToString()) : Next
+        Return sb.ToString()
+    End Function
+
+End Module
