@@ -211,8 +211,10 @@ Partial Public Class FrmMain
 
         KSPWrite_Logging(G_MyLOGLevelNow, 1, "Main End.")
 
-        ' UDP is closed and the initial values are restored before the TCP listener is stopped.
+        ' UDP is closed and the PLC address typed on screen is saved before the TCP listener is
+        ' stopped.
         KSPUDP_Close()
+        G_PLC_IPADR = txtIPAddress.Text.Trim()
         DoSetInitValue2()
 
         TCPListen_Close1()

@@ -67,4 +67,56 @@ Module Ui
         Return sb.ToString()
     End Function
 
+    ' Hex text of bytes, and bytes of hex text.
+    Public Function Hex(ByVal bytData() As Byte) As String
+        Return BitConverter.ToString(bytData).Replace("-", "")
+    End Function
+
+    Public Function Bytes(ByVal sHex As String) As Byte()
+        Dim bytRet(sHex.Length \ 2 - 1) As Byte
+        For i As Integer = 0 To bytRet.Length - 1
+            bytRet(i) = Convert.ToByte(sHex.Substring(i * 2, 2), 16)
+        Next
+        Return bytRet
+    End Function
+
+    ' Sends a request to the listening form and returns what it answers ("" when nothing comes).
+    Public Function Exchange(ByVal cli As Net.Sockets.TcpClient, ByVal bytReq() As Byte, Optional ByVal intMSec As Integer = 3000) As Byte()
+        cli.GetStream().Write(bytReq, 0, bytReq.Length)
+        WaitFor(Function() cli.Available > 0, intMSec)
+        Pump(200)
+        Dim bytRes(cli.Available - 1) As Byte
+        If bytRes.Length > 0 Then cli.GetStream().Read(bytRes, 0, bytRes.Length)
+        Return bytRes
+    End Function
+
+    ' Starts the form's listener (開始) and connects a client to it.
+    Public Function StartListening(ByVal frm As FrmMain, ByVal intPort As Integer) As Net.Sockets.TcpClient
+        frm.btnStart.PerformClick()
+        Dim cli As New Net.Sockets.TcpClient("127.0.0.1", intPort)
+        Return cli
+    End Function
+
+    ' Closes the first message box (or other dialog of Windows Forms' own) that shows while
+    ' the action runs, and returns its caption ("" when none showed).
+    Public Function DismissDialogDuring(ByVal act As Action) As String
+        Dim sCaption As String = ""
+        Dim tmr As New Timer() With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms
+                                     If f.GetType().Namespace.StartsWith("System.Windows.Forms") Then
+                                         sCaption = f.Text
+                                         tmr.Stop()
+                                         f.Close()
+                                         Exit For
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        act()
+        Pump(300)
+        tmr.Stop()
+        Return sCaption
+    End Function
+
 End Module
