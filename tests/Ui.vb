@@ -48,6 +48,11 @@ Module Ui
     Public Function StartMain(ByVal intProtocol As Integer, ByVal intPort As Integer) As FrmMain
         IO.File.Copy(IO.Path.Combine(AppDir, "..", "..", "..", "..", "src", "DEFAULTDEVICE.INI"), IO.Path.Combine(AppDir, "DEFAULTDEVICE.INI"), True)
         WriteSimulationIni(intProtocol, intPort)
+        Return ShowMain()
+    End Function
+
+    ' Starts the main window with the settings as they are.
+    Public Function ShowMain() As FrmMain
         Dim frm As FrmMain = Global.MILATIX.My.MyProject.Forms.FrmMain
         frm.Show()
         Assert.True(WaitFor(Function() frm.cmbSendData.Items.Count > 0), "start-up step did not run")
@@ -97,26 +102,25 @@ Module Ui
         Return cli
     End Function
 
-    ' Closes the first message box (or other dialog of Windows Forms' own) that shows while
-    ' the action runs, and returns its caption ("" when none showed).
-    Public Function DismissDialogDuring(ByVal act As Action) As String
-        Dim sCaption As String = ""
-        Dim tmr As New Timer() With {.Interval = 100}
+    ' Answers each dialog of Windows Forms' own (message box, file dialog) that shows while the
+    ' action runs with its accept button, and returns their captions.
+    Public Function AcceptDialogsDuring(ByVal act As Action) As List(Of String)
+        Dim lstCaption As New List(Of String)
+        Dim tmr As New Timer() With {.Interval = 200}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
-                                     If f.GetType().Namespace.StartsWith("System.Windows.Forms") Then
-                                         sCaption = f.Text
-                                         tmr.Stop()
-                                         f.Close()
+                                     If f.GetType().Namespace.StartsWith("System.Windows.Forms") AndAlso f.Visible Then
+                                         lstCaption.Add(f.Text)
+                                         f.AcceptButton.PerformClick()
                                          Exit For
                                      End If
                                  Next
                              End Sub
         tmr.Start()
         act()
-        Pump(300)
+        Pump(400)
         tmr.Stop()
-        Return sCaption
+        Return lstCaption
     End Function
 
 End Module
