@@ -271,7 +271,7 @@ Partial Public Class FrmMain
         Dim intCnt As Integer = 1
 
         While intCnt <= KSD_CmdCnt
-            Select Case KSD_Cmd(intCnt).ToUpper()
+            Select Case KSD_Cmd(intCnt)
                 Case "-S"
                     G_SuperUser = GC_SUPER_USER
                 Case "-R"
