@@ -227,18 +227,16 @@ Partial Public Class FrmMain
             .intStartDevNoRD = CInt(Val(txtStartAdr.Text))
             .sDevWR = txtWriteRegister.Text.Trim()
             .intStartDevNoWR = CInt(Val(txtStartAdr2.Text))
+
+            G_KeyenceRDRegisterSHU = .sDevRD
+            G_KeyenceRDRegisterTopAdr = .intStartDevNoRD
+            G_KeyenceWRRegisterSHU = .sDevWR
+            G_KeyenceWRRegisterTopAdr = .intStartDevNoWR
             For intCnt As Integer = 1 To GC_PLCMEMR_NUM
                 .intPLCMEMRD_Data(intCnt) = CInt(Val(txtReadReg(intCnt - 1).Text))
+                G_KeyenceRDRegister(intCnt) = .intPLCMEMRD_Data(intCnt)
             Next
         End With
-
-        G_KeyenceRDRegisterSHU = txtReadRegister.Text.Trim()
-        G_KeyenceRDRegisterTopAdr = CInt(Val(txtStartAdr.Text))
-        For intCnt As Integer = 1 To GC_KEYENCE_RDREGCnt
-            G_KeyenceRDRegister(intCnt) = CInt(Val(txtReadReg(intCnt - 1).Text))
-        Next
-        G_KeyenceWRRegisterSHU = txtWriteRegister.Text.Trim()
-        G_KeyenceWRRegisterTopAdr = CInt(Val(txtStartAdr2.Text))
     End Sub
 
     Public Sub DoSetFromGlobalVarToForm_WRITREG()

@@ -13,8 +13,6 @@ Module ModMELSECQ_1E
     Public Function DoCheckIf1E(ByRef bytReceiveBuffer() As Byte, ByVal intLen As Integer) As Integer
         Dim intNum As Integer
 
-        If intLen < 1 Then Return -1
-
         Select Case bytReceiveBuffer(0)
             Case &H1
                 If intLen < C_1E_HEADLEN Then Return -1

@@ -4,28 +4,21 @@ Public Class SendTests
     Private Const C_READ3E As String = "500000FFFF03000C000100010400006400A80800"
 
     ' Reads from the PLC side until intLen bytes came or the time is up.
-    Private Shared Function Receive(ByVal plc As Net.Sockets.TcpClient, ByVal intLen As Integer, Optional ByVal bPump As Boolean = False) As Byte()
+    Private Shared Function Receive(ByVal plc As Net.Sockets.TcpClient, ByVal intLen As Integer) As Byte()
         Dim lst As New List(Of Byte)
-        Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        While lst.Count < intLen AndAlso sw.ElapsedMilliseconds < 20000
-            If plc.Available > 0 Then
-                Dim bytBuf(plc.Available - 1) As Byte
-                plc.GetStream().Read(bytBuf, 0, bytBuf.Length)
-                lst.AddRange(bytBuf)
-            ElseIf bPump Then
-                Ui.Pump(20)
-            Else
-                Threading.Thread.Sleep(20)
-            End If
-        End While
+        Ui.WaitFor(Function()
+                       If plc.Available > 0 Then
+                           Dim bytBuf(plc.Available - 1) As Byte
+                           plc.GetStream().Read(bytBuf, 0, bytBuf.Length)
+                           lst.AddRange(bytBuf)
+                       End If
+                       Return lst.Count >= intLen
+                   End Function, 20000)
         Return lst.ToArray()
     End Function
 
     Private Shared Function Accept(ByVal lsn As Net.Sockets.TcpListener) As Net.Sockets.TcpClient
-        Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        While Not lsn.Pending() AndAlso sw.ElapsedMilliseconds < 20000
-            Threading.Thread.Sleep(20)
-        End While
+        Ui.WaitFor(Function() lsn.Pending(), 20000)
         Return lsn.AcceptTcpClient()
     End Function
 
@@ -97,10 +90,7 @@ Public Class SendTests
         Using p As Process = StartProgram("-S -R")
             Try
                 ' the program is ready once its UDP port is bound
-                Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-                While Not IO.File.ReadAllText("/proc/net/udp").Contains(":" & (5136).ToString("X4") & " ") AndAlso sw.ElapsedMilliseconds < 20000
-                    Threading.Thread.Sleep(100)
-                End While
+                Ui.WaitFor(Function() IO.File.ReadAllText("/proc/net/udp").Contains(":" & (5136).ToString("X4") & " "), 20000)
                 Using udp As New Net.Sockets.UdpClient()
                     Dim bytCmd() As Byte = Text.Encoding.ASCII.GetBytes(C_READ3E)
                     udp.Send(bytCmd, bytCmd.Length, "127.0.0.1", 5136)
@@ -139,7 +129,7 @@ Public Class SendTests
                        kwin.btnCmdWR.PerformClick()
                        kwin.btnCmdWRS.PerformClick()
                        kwin.btnCmdRD.PerformClick()
-                       Assert.Equal(sExpect, Text.Encoding.ASCII.GetString(Receive(plc, sExpect.Length, True)))
+                       Assert.Equal(sExpect, Text.Encoding.ASCII.GetString(Receive(plc, sExpect.Length)))
                    End Using
                    kwin.Close()
                    Ui.CloseMain(frm)

@@ -38,10 +38,10 @@ Module Ui
     End Sub
 
     ' SIMULATION.INI as the settings dialog writes it: protocol, TCP/IP, listen port and PLC address.
-    Public Sub WriteSimulationIni(ByVal intProtocol As Integer, ByVal intPort As Integer, Optional ByVal sPlcIp As String = "127.0.0.1")
+    Public Sub WriteSimulationIni(ByVal intProtocol As Integer, ByVal intPort As Integer)
         IO.File.WriteAllText(IO.Path.Combine(AppDir, "SIMULATION.INI"), _
             "[PROTOCOLSELECT]" & vbLf & "PROTOCOL=" & intProtocol & vbLf & "[TCP/IP-COM]" & vbLf & "COMSELECT=0" & vbLf & _
-            "[TCP/IP]" & vbLf & "LISTENPORT=" & intPort & vbLf & "PLCIPADR=" & sPlcIp & vbLf)
+            "[TCP/IP]" & vbLf & "LISTENPORT=" & intPort & vbLf & "PLCIPADR=127.0.0.1" & vbLf)
     End Sub
 
     ' Starts the main window with these settings and waits for its start-up step (the send list).
@@ -98,8 +98,7 @@ Module Ui
     ' Starts the form's listener (開始) and connects a client to it.
     Public Function StartListening(ByVal frm As FrmMain, ByVal intPort As Integer) As Net.Sockets.TcpClient
         frm.btnStart.PerformClick()
-        Dim cli As New Net.Sockets.TcpClient("127.0.0.1", intPort)
-        Return cli
+        Return New Net.Sockets.TcpClient("127.0.0.1", intPort)
     End Function
 
     ' Answers each dialog of Windows Forms' own (message box, file dialog) that shows while the
