@@ -145,7 +145,7 @@ Module ModMELSECQCommon
         num = num + 1
         G_DeviceMark(num) = "W" ''リンクレジスタ
         G_DeviceCodeASCII(num) = "W*"
-        G_DeviceCodeBinHex(num) = "B0"    ''LINK Register(WORD),  "W"
+        G_DeviceCodeBinHex(num) = "B4"    ''LINK Register(WORD),  "W"
         num = num + 1
         G_DeviceMark(num) = "TS" ''タイマー接点
         G_DeviceCodeASCII(num) = "TS"

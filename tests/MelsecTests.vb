@@ -69,10 +69,15 @@ Public Class MelsecTests
                    Using cli = Ui.StartListening(frm, 5114)
                        ' D131 is the last read word; D132 and W100 lie outside the window
                        Assert.Equal("D00000FFFF0300060000000700" & "0000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C00100001040000830000A80200"))))
-                       Assert.Equal("D00000FFFF030004000000" & "0000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C00100001040000640000B00100"))))
+                       Assert.Equal("D00000FFFF030004000000" & "0000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C00100001040000640000B40100"))))
                        ' writes past D135 or to another device are dropped
                        Ui.Exchange(cli, Ui.Bytes("500000FFFF03001000100001140000870000A80200" & "01000200"))
-                       Ui.Exchange(cli, Ui.Bytes("500000FFFF03000E00100001140000780000B00100" & "0300"))
+                       Ui.Exchange(cli, Ui.Bytes("500000FFFF03000E00100001140000780000B40100" & "0300"))
+                       ' with the read register set to W200 (表示レジスタ設定), a read with W's code B4 answers the screen
+                       frm.表示レジスタ設定ToolStripMenuItem.PerformClick()
+                       frm.txtReadRegister.Text = "W" : frm.txtStartAdr.Text = "200" : frm.txtData002.Text = "14"
+                       frm.表示レジスタ設定ToolStripMenuItem.PerformClick()
+                       Assert.Equal("D00000FFFF030008000000" & "05000E000000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C00100001040000C80000B40300"))))
                    End Using
                    Assert.Equal({"0", "0", "1"}, {frm.txtData101.Text, frm.txtData115.Text, frm.txtData116.Text})
                    Ui.CloseMain(frm)

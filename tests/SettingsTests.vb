@@ -57,7 +57,7 @@ Public Class SettingsTests
                    Assert.False(frm.txtReadRegister.Enabled Or frm.txtStartAdr2.Enabled)
                    Assert.Contains("[PROTOCOL02]" & vbLf & "RDDEVICE=W" & vbLf & "RDDEVICENO=200" & vbLf & "WRDEVICE=M" & vbLf & "WRDEVICENO=300", IniText("DEFAULTDEVICE.INI"))
                    Assert.Contains("[PROTOCOL01]" & vbLf & "RDDEVICE=D" & vbLf & "RDDEVICENO=100", IniText("DEFAULTDEVICE.INI"))
-                   Assert.Equal("500000FFFF03000C00010001040000C80000B00800(Read:W Adr(Hex):C8 Len:8)", frm.cmbSendData.Items(0).ToString())
+                   Assert.Equal("500000FFFF03000C00010001040000C80000B40800(Read:W Adr(Hex):C8 Len:8)", frm.cmbSendData.Items(0).ToString())
                    Assert.Contains("(Write:M Adr(Hex):12C Len:8)", frm.cmbSendData.Items(1).ToString())
                    Ui.CloseMain(frm)
                End Sub)
