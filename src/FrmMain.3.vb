@@ -28,10 +28,11 @@ Partial Public Class FrmMain
                     SerialPort1.Parity = System.IO.Ports.Parity.None
             End Select
 
-            ' Codes outside 0 to 2 select OnePointFive.
+            ' Codes outside 0 to 2 select OnePointFive. A serial port cannot use no stop bits, so
+            ' code 0 (None) opens with one.
             Select Case G_RS232CStopBits
                 Case 0
-                    SerialPort1.StopBits = System.IO.Ports.StopBits.None
+                    SerialPort1.StopBits = System.IO.Ports.StopBits.One
                 Case 1
                     SerialPort1.StopBits = System.IO.Ports.StopBits.One
                 Case 2

@@ -111,11 +111,12 @@ Public Class FrmSetBaseInf
 
         If iTCPCOMselect = 0 Then
             'ポートNo取得
-            If txtPortNo.Text.Trim = "" Then
+            ' Val takes the leading number only, e.g. "502x" gives 502; empty text, "abc" (0) and
+            ' numbers past 65535 are refused like a missing port.
+            If Val(txtPortNo.Text.Trim) < 1 Or Val(txtPortNo.Text.Trim) > 65535 Then
                 txtPortNo.Focus()
                 Exit Function
             End If
-            ' Val takes the leading number only, e.g. "502x" gives 502 and "abc" gives 0.
             G_CLient1PortNo = CInt(Val(txtPortNo.Text.Trim))
         Else
             'RS232c情報取得

@@ -62,11 +62,11 @@ Module KSPGETFIELDCOMMON
 
         If ((Loc3 >= Loc) And (Loc3 <= Loc2)) Then
             Loc3 = Loc3 + 1
-            If (Loc3 < Length) Then
+            If (Loc3 <= Length) Then
                 'search for the match terminating delimiter
                 Loc2 = InStr(Loc3, lin, Chr(&H22), CompareMethod.Binary)
                 If Loc2 = Loc3 Then lreturn = ""
-                If (Loc2 > Loc3) Then
+                If (Loc2 >= Loc3) Then
 
                     lreturn = Mid$(lin, Loc3, Loc2 - Loc3)
                     Loc = Loc2 + 1

@@ -94,7 +94,10 @@ Module Logging
         FileClose(FileNumber)
 
         KSPLogManagement(Index)
+        Exit Sub
 EndSub:
+        ' 書込みエラーでも開いたファイルは閉じる
+        If FileNumber > 0 Then FileClose(FileNumber)
     End Sub
 
     ''' <summary>
@@ -124,7 +127,10 @@ EndSub:
         FileClose(FileNumber)
 
         KSPLogManagement(C_FatalLogID)
+        Exit Sub
 EndSub:
+        ' 書込みエラーでも開いたファイルは閉じる
+        If FileNumber > 0 Then FileClose(FileNumber)
     End Sub
     Public Sub KSPLoggingInfoInicial()
         Dim Ind As Integer
@@ -229,7 +235,7 @@ EndFunc:
         ElseIf Unit = "M" Then
             KSPUnitToNum = 1024 * 1024
         ElseIf Unit = "G" Then
-            KSPUnitToNum = 1024 * 1024 * 1023
+            KSPUnitToNum = 1024 * 1024 * 1024
         End If
     End Function
 
@@ -323,12 +329,13 @@ Module KSPMAKELOGGINGINI
             Exit Sub
         End If
 
+        Dim sw1 As System.IO.StreamWriter = Nothing
         Try
             Dim bAddFg As Boolean
             bAddFg = False
-            ' False means any existing file is overwritten. Errors are swallowed, so a failed
-            ' write leaves no file and reports nothing.
-            Dim sw1 As New System.IO.StreamWriter(IniFileName, bAddFg, System.Text.Encoding.GetEncoding("shift_jis"))
+            ' False means any existing file is overwritten. Errors are swallowed and report
+            ' nothing; a failed write still closes the file.
+            sw1 = New System.IO.StreamWriter(IniFileName, bAddFg, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim ii As Integer
             For ii = 1 To Loc_LOGGINGINI.Length
                 sw1.WriteLine(Loc_LOGGINGINI(ii - 1))
@@ -336,7 +343,10 @@ Module KSPMAKELOGGINGINI
 
             sw1.Close()
         Catch ex As Exception
-
+            Try
+                If sw1 IsNot Nothing Then sw1.Dispose()
+            Catch
+            End Try
         End Try
     End Sub
 

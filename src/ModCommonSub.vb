@@ -11,8 +11,8 @@ Module ModCommonSub
      System.Text.Encoding.GetEncoding("shift-jis")
 
     ''' <summary>
-    ''' Reads hex text, e.g. "1F" gives 1*16+15 = 31. Lower-case a-f are not digits here. Nothing
-    ''' gives 0. An overflow (past "7FFFFFFF") is swallowed and returns the value built before the
+    ''' Reads hex text, e.g. "1F" gives 1*16+15 = 31. Lower-case a-f are not digits here: any
+    ''' character that is not a hex digit gives -1, the error. Nothing gives 0. An overflow (past "7FFFFFFF") is swallowed and returns the value built before the
     ''' digit that overflowed.
     ''' </summary>
     Public Function DoRetValHex(ByVal strVal As String) As Integer
@@ -24,6 +24,7 @@ Module ModCommonSub
 
             For i = 1 To strVal.Length
                 outInt = DoRetStrNumHex(strVal.Substring(i - 1, 1))
+                If outInt < 0 Then Return -1
                 ret = ret * 16 + outInt
             Next
         Catch ex As Exception
@@ -383,10 +384,11 @@ Module ModCommonSub
 
         font.Dispose()
         ' The bitmap keeps the drawn pixels, so the font and Graphics can be released before
-        ' display. The bitmap itself is handed to the box, not disposed.
+        ' display. The bitmap itself is handed to the box; the one it held before is disposed.
         g.Dispose()
 
         'PictureBox1に表示する
+        If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
         PictureBox1.Image = bmp
 
     End Sub
@@ -417,6 +419,7 @@ Module ModCommonSub
         g.Dispose()
 
         'PictureBox1に表示する
+        If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
         PictureBox1.Image = bmp
 
     End Sub

@@ -145,6 +145,8 @@ Module ModKV_L20V
         sHenkan = KspGetField_Space(bpntr, sCMDAll)
         Dim IsHenkan As Integer
         IsHenkan = DoAnalyzeKeyenceREGEtc(sHenkan)
+        'RD,RDS,WR,WRSはデバイス・形式の誤りでエラー
+        If IsHenkan < 0 And defai >= 13 And defai <= 16 Then Return sERR1
         Select Case defai
             Case 1
                 sAns = "CC"
@@ -227,6 +229,8 @@ Module ModKV_L20V
     Public Sub DoKeyenceSetRegister(sDevSHU As String, intDevNo As Integer, intDevFmtNo As Integer, intRegTyp As Integer, sVal As String)
         Dim regADR As Integer = 0 'PMAC REGISTER Offset
         Dim DevIX As Integer = IsKeyenceCurrentReg(sDevSHU, intDevNo, intDevFmtNo, intRegTyp)
+        'レジスタ範囲外は書かない
+        If DevIX < 1 Then Exit Sub
         Call DoKeyenceSetSelectedRegVal(DevIX, intDevFmtNo, intRegTyp, sVal)
     End Sub
 
@@ -241,6 +245,8 @@ Module ModKV_L20V
     Public Function DoKeyenceGetRegisterVal(sDevSHU As String, intDevNo As Integer, intDevFmtNo As Integer, intRegTyp As Integer) As Integer
         Dim regVal As Integer = 0 'PMAC REGISTER Offset
         Dim DevIX As Integer = IsKeyenceCurrentReg(sDevSHU, intDevNo, intDevFmtNo, intRegTyp)
+        'レジスタ範囲外は0
+        If DevIX < 1 Then Return regVal
         regVal = DoKeyenceGetSelectedRegVal(DevIX, intDevFmtNo, intRegTyp)
         Return regVal
     End Function
@@ -271,6 +277,7 @@ Module ModKV_L20V
                 ans2 = VL
             Case 2 '   888Dev = KeyenceFmt_S '"S" -32768～+32767の10進数(5桁)
                 ans2 = VL
+                If ans2 > 32767 Then ans2 = ans2 - 65536
             Case 3 '   888Dev = KeyenceFmt_D '"D" 00000000～4294967295の10進数(10桁)
                 ans2 = VL << 16
                 ans2 = ans2 And &HFFFF0000
@@ -308,7 +315,7 @@ Module ModKV_L20V
             Case 2 '   Dev = KeyenceFmt_S '"S" -32768～+32767の10進数(5桁)        */
                 VL = Val(sVal)
             Case 3 '   Dev = KeyenceFmt_D '"D" 00000000～4294967295の10進数(10桁) */
-                Dim valTemp As Integer : valTemp = Val(sVal)
+                Dim valTemp As Long : valTemp = Val(sVal)
                 VL = (valTemp >> 16) And &HFFFF
                 VH = valTemp And &HFFFF
             Case 4 '   Dev = KeyenceFmt_L '"L" 4000000000～+2147483647の10進数(10桁)*/
@@ -342,7 +349,11 @@ Module ModKV_L20V
         Else
 
             If intDevFmtNo = 6 Then
-                G_KeyenceWRRegister(ix) = G_KeyenceWRRegister(ix) Or maskPata
+                If Val(sVal) = 0 Then
+                    G_KeyenceWRRegister(ix) = G_KeyenceWRRegister(ix) And Not maskPata
+                Else
+                    G_KeyenceWRRegister(ix) = G_KeyenceWRRegister(ix) Or maskPata
+                End If
                 Exit Sub
             End If
             If ix <= GC_KEYENCE_WRREGCnt Then
@@ -505,15 +516,15 @@ Module ModKV_L20V
                 sAns = intRegVal.ToString("00000")
             Case 2 '"S" '"S" -32768～+32767の10進数(5桁)
                 If intRegVal < 0 Then
-                    sAns = intRegVal.ToString("000000")
+                    sAns = intRegVal.ToString("00000")
                 Else
                     sAns = "+" & intRegVal.ToString("00000")
                 End If
             Case 3 '"D" '"D" 00000000～4294967295の10進数(10桁)
-                sAns = intRegVal.ToString("0000000000")
+                sAns = (CLng(intRegVal) And &HFFFFFFFFL).ToString("0000000000")
             Case 4 '"L" '"L" 4000000000～+2147483647の10進数(10桁)
                 If intRegVal < 0 Then
-                    sAns = intRegVal.ToString("00000000000")
+                    sAns = intRegVal.ToString("0000000000")
                 Else
                     sAns = "+" & intRegVal.ToString("0000000000")
                 End If

@@ -499,7 +499,7 @@ Module ModMELSECQCommon
         sLocDev = iDeviceWord.Trim()
         ' The lookup returns 0 for an unknown or differently cased name. Zero is then replaced by
         ' the default code &H4420.
-        rtnValue = DoCheckDeviceWordMELSEC(iDeviceWord)
+        rtnValue = DoCheckDeviceWordMELSEC(sLocDev)
         If (rtnValue = 0) Then
             rtnValue = G_MelsecDevCodeDefault
         End If
@@ -663,7 +663,7 @@ Module ModMELSECQCommon
         Dim intLen As Integer
         intLen = sPLCHexAll.Length
         If intLen < intPnt Then Return 0
-        If (intLen - intPnt + 1) < 4 Then Return 0
+        If (intLen - intPnt) < 4 Then Return 0
         Dim rtnVal As Integer
         ' intPnt is a zero-based character offset: for "AA3412" with intPnt 2 the result is
         ' &H1234.

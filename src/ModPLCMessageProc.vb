@@ -74,7 +74,7 @@ Module ModPLCMessageProc
         ' the whole pending data.
         strHex = ModCommonSub.DoRetHex_ByByte(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
-        intRet = ModMELSECQ_1E.DoCheckIf1E(bytReceiveBuffer, intLen)
+        intRet = ModMELSECQ_1E.DoCheckIf1E(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
         ' -1 keeps the accumulated bytes so the next call appends to them; every other result
         ' empties the buffer.
@@ -82,7 +82,7 @@ Module ModPLCMessageProc
             Case 0
                 FrmMain.DoDispSub("Recv:OK[" & Loc_BytRecvAllLen1.ToString() & "][" & strHex & "]")
 
-                strWork = ModMELSECQ_1E.DoAnalyze1E(bytReceiveBuffer, intLen)
+                strWork = ModMELSECQ_1E.DoAnalyze1E(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
                 Loc_BytRecvAllLen1 = 0
 
@@ -91,7 +91,7 @@ Module ModPLCMessageProc
             Case 1
                 FrmMain.DoDispSub("Recv:OK[" & Loc_BytRecvAllLen1.ToString() & "][" & strHex & "]")
 
-                strWork = ModMELSECQ_1E.DoAnalyze1E(bytReceiveBuffer, intLen)
+                strWork = ModMELSECQ_1E.DoAnalyze1E(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
                 ' Only result 1 copies the global write-register values back to the form after
                 ' parsing.
@@ -135,13 +135,13 @@ Module ModPLCMessageProc
 
         strHex = ModCommonSub.DoRetHex_ByByte(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
-        intRet = ModMELSECQ_3E.DoCheckIf3E(bytReceiveBuffer, intLen)
+        intRet = ModMELSECQ_3E.DoCheckIf3E(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
         Select Case intRet
             Case 0
                 FrmMain.DoDispSub("Recv:OK[" & Loc_BytRecvAllLen1.ToString() & "][" & strHex & "]")
 
-                strWork = ModMELSECQ_3E.DoAnalyze3E(bytReceiveBuffer, intLen)
+                strWork = ModMELSECQ_3E.DoAnalyze3E(Loc_BytRecv1, Loc_BytRecvAllLen1)
 
                 Loc_BytRecvAllLen1 = 0
 

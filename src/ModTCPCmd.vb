@@ -129,9 +129,8 @@ Module ModTCPCmd
         ' The total in characters is the field position, plus 4 for the field itself, plus 2 per
         ' counted byte. D000 with count 12 gives 14 + 4 + 24 = 42 characters, that is 21 bytes.
         intAllLen = intTopDataLen + 4 + (intTopLen * 2)
-        ' An incomplete reply is not kept for the next call; the whole buffer is cleared.
+        ' An incomplete reply stays in sPLCData, so the rest can be added for the next call.
         If intAllLen > sPLCData.Length Then
-            sPLCData = "" '自はなぜか０がくっついてきた
             Return ""
         End If
 

@@ -226,7 +226,8 @@ Partial Public Class FrmMain
         Dim sMsg As String
         Dim nRet As Integer
 
-        If (cmbSendData.Text.Trim() = "") Then Exit Sub
+        ' Text shorter than 4 characters is not sent, and nothing is disabled for it.
+        If (cmbSendData.Text.Trim().Length < 4) Then Exit Sub
 
         DoControlEnableDisable1(False)
         tmrTCPListen.Enabled = False
@@ -238,8 +239,6 @@ Partial Public Class FrmMain
 
         nRet = 0
         sMsg = cmbSendData.Text.Trim()
-
-        If (sMsg.Length < 4) Then Exit Sub
 
         ' A message starting with "(" is never sent. Otherwise everything from "(" on is cut off,
         ' e.g. "ABCD (3)" sends "ABCD".
@@ -844,6 +843,8 @@ Partial Public Class FrmMain
 
 
         Catch ex As Exception
+            '接続できなかったソケットは閉じる
+            If Loc_objTcpClient2 IsNot Nothing Then Loc_objTcpClient2.Close()
         End Try
     End Sub
 

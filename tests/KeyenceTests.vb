@@ -69,6 +69,16 @@ Public Class KeyenceTests
         Assert.Equal("OK", ModKV_L20V.DoKeyenceAnalyzeCMD("WR EM120 9"))
         Assert.DoesNotContain(9, G_KeyenceWRRegister.Skip(1))
         Assert.Equal("E1", ModKV_L20V.DoKeyenceAnalyzeCMD("R"))
+
+        ' signed and 32-bit values, bits cleared by 0, writes outside the window, unknown devices
+        Assert.Equal({"-00001", "4294901760", "-0000065536"}, {ModKV_L20V.DoKeyenceAnalyzeCMD("RD DM103.S"), ModKV_L20V.DoKeyenceAnalyzeCMD("RD DM103.D"), ModKV_L20V.DoKeyenceAnalyzeCMD("RD DM103.L")})
+        Assert.Equal("OK", ModKV_L20V.DoKeyenceAnalyzeCMD("WR DM122.D 4294967295"))
+        Assert.Equal({&HFFFF, &HFFFF}, {G_KeyenceWRRegister(3), G_KeyenceWRRegister(4)})
+        ModKV_L20V.DoKeyenceAnalyzeCMD("WR DM121.B 1")
+        ModKV_L20V.DoKeyenceAnalyzeCMD("WR DM121.B 0")
+        ModKV_L20V.DoKeyenceAnalyzeCMD("WR DM136.D 65539")
+        Assert.Equal(1, G_KeyenceWRRegister(1))
+        Assert.Equal({"E1", "E1"}, {ModKV_L20V.DoKeyenceAnalyzeCMD("RD ZZ100"), ModKV_L20V.DoKeyenceAnalyzeCMD("WR DM120.X 1")})
     End Sub
 
 End Class

@@ -30,6 +30,9 @@ Public Class MelsecTests
                    Using cli = Ui.StartListening(frm, 5112)
                        Assert.Equal("81006500660067" & "00FFFF", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("01FF0A006400000020440400"))))
                        Assert.Equal("8300", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("03FF0A00780000002044020005000600"))))
+                       ' a request that arrives in two parts is answered once it is whole
+                       Assert.Empty(Ui.Exchange(cli, Ui.Bytes("01FF0A0064"), 1000))
+                       Assert.Equal("810065006600", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("00000020440200"))))
                    End Using
                    Assert.Equal({"5", "6", "0"}, {frm.txtData101.Text, frm.txtData102.Text, frm.txtData103.Text})
                    Ui.CloseMain(frm)
@@ -44,6 +47,9 @@ Public Class MelsecTests
                        Assert.Empty(Ui.Exchange(cli, Ui.Bytes("510000FFFF03000C00100001040000640000A80100"), 1000))
                        Assert.Contains("Recv:ER[21][510000FFFF03000C00100001040000640000A80100]", Ui.Shown(frm))
                        Assert.Equal("D00000FFFF030004000000" & "0000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C00100001040000640000A80100"))))
+                       ' a request that arrives in two parts is answered once it is whole
+                       Assert.Empty(Ui.Exchange(cli, Ui.Bytes("500000FFFF03000C0010"), 1000))
+                       Assert.Equal("D00000FFFF030004000000" & "0000", Ui.Hex(Ui.Exchange(cli, Ui.Bytes("0001040000640000A80100"))))
                    End Using
                    Ui.CloseMain(frm)
                End Sub)

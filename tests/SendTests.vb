@@ -42,6 +42,11 @@ Public Class SendTests
                        Dim bytRes() As Byte = Ui.Bytes("D00000FFFF03000A0000000B00160021002C00")
                        plc.GetStream().Write(bytRes, 0, bytRes.Length)
                        Assert.True(Ui.WaitFor(Function() Ui.Shown(frm).Contains("[0004]002C")))
+                       ' text that is not hex is refused, not sent as other bytes
+                       frm.cmbSendData.Text = "1G02"
+                       frm.btnOneShot.PerformClick()
+                       Assert.Contains("<DoSendTCP1_Bin_Sub Err>", Ui.Shown(frm))
+                       Assert.DoesNotContain("Send:[2][1G02]", Ui.Shown(frm))
                    End Using
                    Assert.Contains("Resp:[19][D00000FFFF03000A0000000B00160021002C00]", Ui.Shown(frm))
                    Assert.Contains("RetCode:0000", Ui.Shown(frm))
@@ -64,6 +69,10 @@ Public Class SendTests
                    Assert.Equal(2, sShown.Split({"<DoSendTCP1_Bin_Sub Err>"}, StringSplitOptions.None).Length - 1)
                    Assert.True(frm.Visible)
                    Assert.True(frm.btnOneShot.Enabled)
+                   ' text too short to send leaves the controls as they are
+                   frm.cmbSendData.Text = "012"
+                   frm.btnOneShot.PerformClick()
+                   Assert.True(frm.btnOneShot.Enabled And frm.btnStart.Enabled)
                    Ui.CloseMain(frm)
                End Sub)
     End Sub

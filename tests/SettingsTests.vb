@@ -41,6 +41,15 @@ Public Class SettingsTests
                    Assert.Equal("DM", frm.txtReadRegister.Text)
                    Ui.CloseMain(frm)
                End Sub)
+        ' COM with stop bits "None" (code 0) opens the port with one stop bit
+        IO.File.WriteAllText(IO.Path.Combine(Ui.AppDir, "SIMULATION.INI"), "[TCP/IP-COM]" & vbLf & "COMSELECT=1" & vbLf & "[RS232C]" & vbLf & "STOPBIT=0" & vbLf)
+        Ui.Run(Sub()
+                   Dim frm As FrmMain = Ui.ShowMain()
+                   frm.SerialPort1.StopBits = IO.Ports.StopBits.Two
+                   frm.btnStart.PerformClick()
+                   Assert.Equal(IO.Ports.StopBits.One, frm.SerialPort1.StopBits)
+                   Ui.CloseMain(frm)
+               End Sub)
     End Sub
 
     <Fact>
@@ -74,6 +83,11 @@ Public Class SettingsTests
         Assert.Equal(0, DoReadAutoUpdateData(sRows))
         Assert.Equal(2, G_AutoDataCnt)
         Assert.Equal({4, 0, 6, 0}, {G_AutoData(2, 1), G_AutoData(2, 2), G_AutoData(2, 3), G_AutoData(2, 4)})
+        ' empty quoted fields, in the middle and at the end of a line
+        Dim intLoc As Integer = 1
+        Dim sLine As String = """"",7,"""""
+        Assert.Equal({"", "7", ""}, {KspGetField(intLoc, sLine), KspGetField(intLoc, sLine), KspGetField(intLoc, sLine)})
+        Assert.True(intLoc > sLine.Length)
 
         ' through the menu: the file dialog opens on AUTODATA.DAT beside the program
         Ui.Run(Sub()
