@@ -12,8 +12,8 @@ Module ModCommonSub
 
     ''' <summary>
     ''' Reads hex text, e.g. "1F" gives 1*16+15 = 31. Lower-case a-f are not digits here: any
-    ''' character that is not a hex digit gives -1, the error. Nothing gives 0. An overflow (past "7FFFFFFF") is swallowed and returns the value built before the
-    ''' digit that overflowed.
+    ''' character that is not a hex digit gives -1, the error. Nothing gives 0. An overflow (past
+    ''' "7FFFFFFF") is swallowed and returns the value built before the digit that overflowed.
     ''' </summary>
     Public Function DoRetValHex(ByVal strVal As String) As Integer
         Dim ret As Integer = 0
