@@ -934,8 +934,8 @@ Partial Public Class FrmMain
 
 
         Dim nRet As Integer
-        ' False converts to 0, which means success; only the Catch block sets -1.
-        nRet = False
+        ' 0 means success; only the Catch block sets -1.
+        nRet = 0
 
         If (G_TCPOpenFlag2 <> 0) Then
             If (Loc_objTcpClient2.Connected = False) Then DoTCPClose2()
@@ -1005,7 +1005,7 @@ Partial Public Class FrmMain
     Private Function DoSendTCP2_Sub(ByVal buff As String) As Integer
         Dim bytResBuffer() As Byte
         Dim nRet As Integer
-        nRet = False
+        nRet = 0
 
         If (G_TCPOpenFlag2 <> 0) Then
             If (Loc_objTcpClient2.Connected = False) Then DoTCPClose2()

@@ -244,7 +244,7 @@ EndFunc:
 
         GetSystemTime(SystemTime)
         ' Returns only the milliseconds, for example "(37)".
-        KSPGet_SystemTimeForLOG = "(" & CInt(SystemTime.wMilliseconds) & ")"
+        KSPGet_SystemTimeForLOG = "(" & SystemTime.wMilliseconds & ")"
 
 
     End Function

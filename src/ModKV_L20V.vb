@@ -383,9 +383,9 @@ Module ModKV_L20V
         Loc_DataFmtNo = 0
 
         Try
-            If sREGEtc Is Nothing Then Return CInt(-1)
+            If sREGEtc Is Nothing Then Return -1
             sLen = sREGEtc.Length
-            If sLen < 1 Then Return CInt(-1)
+            If sLen < 1 Then Return -1
 
             'レジスタまで
             sNext = 1
@@ -437,8 +437,8 @@ Module ModKV_L20V
                     End If
                 Next ix
             Else
-                If Loc_DataFormat.Length <> 2 Then Return CInt(-1)
-                If Loc_DataFormat.Substring(0, 1) <> "." Then Return CInt(-1)
+                If Loc_DataFormat.Length <> 2 Then Return -1
+                If Loc_DataFormat.Substring(0, 1) <> "." Then Return -1
                 Loc_DataFormat = Loc_DataFormat.Substring(1, 1)
             End If
 
@@ -450,14 +450,14 @@ Module ModKV_L20V
                 End If
             Next ix
 
-            If Loc_RegNo < 1 Then Return CInt(-1)
+            If Loc_RegNo < 1 Then Return -1
 
             Loc_DataFmtNo = DoKeyenceConvDataFmt(Loc_DataFormat)
 
-            If Loc_DataFmtNo < 1 Then Return CInt(-1)
+            If Loc_DataFmtNo < 1 Then Return -1
 
         Catch ex As Exception
-            Return CInt(-1)
+            Return -1
         End Try
         Return 0
     End Function
@@ -542,7 +542,7 @@ Module ModKV_L20V
     End Function
     '
     '   Returns index value, if currently saved value,
-    '   otherwise returns CInt(0)
+    '   otherwise returns 0
     '
     Private Function IsKeyenceCurrentReg(ByVal sDevSHU As String, ByVal intDevNo As Integer, ByVal intDevFmtNo As Integer, ByVal intRegTyp As Integer) As Integer
         Dim tmpIx As Integer = 0
@@ -570,9 +570,9 @@ Module ModKV_L20V
     End Function
     Private Function IsNumeric(sCHR1 As String) As Boolean
         If sCHR1 >= "0" And sCHR1 <= "9" Then
-            Return CBool(True)
+            Return True
         Else
-            Return CBool(False)
+            Return False
         End If
 
     End Function
