@@ -8,9 +8,6 @@ Partial Public Class FrmMain
     Private Const C_MAX_ADDLINE As Integer = 100
 
     Private Sub DoRSOpen()
-        G_ConnectRS232C_Port = G_ConnectRS232C_Port
-        G_RS232CBaudRate = G_RS232CBaudRate
-
         Try
             SerialPort1.PortName = G_ConnectRS232C_Port
             SerialPort1.BaudRate = G_RS232CBaudRate

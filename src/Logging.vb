@@ -153,17 +153,16 @@ EndSub:
         Dim LogFiles As Integer
         LogFiles = GetPrivateProfileInt("LogFilesInfo", "LogFiles", 0, MainIniName)
 
-        Dim ResultLng As Integer
         ' Slots are 1-based and slot 0 stays empty. LogFiles must not exceed GC_LogFiles_MAX.
         For Ind = 1 To LogFiles
             ' Work is reused for each read. Values longer than its 256-character capacity come
             ' back cut short.
-            ResultLng = GetPrivateProfileString("LogIDName", "Log" & Ind, "", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
+            GetPrivateProfileString("LogIDName", "Log" & Ind, "", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
             AdmLogs(Ind).IDName = Work.ToString()
             If AdmLogs(Ind).IDName <> "" Then
-                ResultLng = GetPrivateProfileString(AdmLogs(Ind).IDName, "FileName", "", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
+                GetPrivateProfileString(AdmLogs(Ind).IDName, "FileName", "", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
                 AdmLogs(Ind).FileName = Work.ToString()
-                ResultLng = GetPrivateProfileString(AdmLogs(Ind).IDName, "LogUnit", "K", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
+                GetPrivateProfileString(AdmLogs(Ind).IDName, "LogUnit", "K", Work, Convert.ToUInt32(Work.Capacity), MainIniName)
                 FileSizeUnitToNum = KSPUnitToNum(Work.ToString())
                 ' Limit in bytes is the unit times LogSize. The defaults here give 10 * 1024 *
                 ' 1024 = 10485760, and a missing key gives K * 1 = 1024.
@@ -194,9 +193,8 @@ EndSub:
             If AdmLogs(LogID).NowGeneration > AdmLogs(LogID).FileGeneration Then
                 AdmLogs(LogID).NowGeneration = 1
             End If
-            Dim retLng As Integer
             '更新
-            retLng = KSPWrite_ini_LogGene(Loc_LoggingININame, LogID)
+            KSPWrite_ini_LogGene(Loc_LoggingININame, LogID)
             Dim FileNumber As Integer
             FileNumber = FreeFile()
             'ファイルクリア
@@ -331,11 +329,9 @@ Module KSPMAKELOGGINGINI
 
         Dim sw1 As System.IO.StreamWriter = Nothing
         Try
-            Dim bAddFg As Boolean
-            bAddFg = False
             ' False means any existing file is overwritten. Errors are swallowed and report
             ' nothing; a failed write still closes the file.
-            sw1 = New System.IO.StreamWriter(IniFileName, bAddFg, System.Text.Encoding.GetEncoding("shift_jis"))
+            sw1 = New System.IO.StreamWriter(IniFileName, False, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim ii As Integer
             For ii = 1 To Loc_LOGGINGINI.Length
                 sw1.WriteLine(Loc_LOGGINGINI(ii - 1))

@@ -227,7 +227,6 @@ Module ModKV_L20V
 
     'Keyenceへはリード(RD)２Byte固定(60000～90000番台はリード(RD)連続３Byte)
     Public Sub DoKeyenceSetRegister(sDevSHU As String, intDevNo As Integer, intDevFmtNo As Integer, intRegTyp As Integer, sVal As String)
-        Dim regADR As Integer = 0 'PMAC REGISTER Offset
         Dim DevIX As Integer = IsKeyenceCurrentReg(sDevSHU, intDevNo, intDevFmtNo, intRegTyp)
         'レジスタ範囲外は書かない
         If DevIX < 1 Then Exit Sub
@@ -243,7 +242,7 @@ Module ModKV_L20V
     End Function
 
     Public Function DoKeyenceGetRegisterVal(sDevSHU As String, intDevNo As Integer, intDevFmtNo As Integer, intRegTyp As Integer) As Integer
-        Dim regVal As Integer = 0 'PMAC REGISTER Offset
+        Dim regVal As Integer = 0
         Dim DevIX As Integer = IsKeyenceCurrentReg(sDevSHU, intDevNo, intDevFmtNo, intRegTyp)
         'レジスタ範囲外は0
         If DevIX < 1 Then Return regVal

@@ -208,22 +208,15 @@ Module ModMELSECQCommon
         Dim intNum As Integer
         Dim rtnVal As String
         Dim iDevCode As Integer
-        Dim intCH As Integer
-        intCH = 0
-        intAdr = 0
-        intNum = 0
         rtnVal = ""
 
-        intCH = 15
         ' Fixed offsets in the binary 3E request: a three-byte little-endian start address at 15
         ' and the device-code byte at 18.
-        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, intCH)
-        intCH = 18
+        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, 15)
         ' An unknown byte, or a mark missing from the MELSEC list such as "SM" or "L", resolves to
         ' &H4420.
-        iDevCode = DoCnvRcvDevCode2DeviceCode(bytReceiveBuffer(intCH))
-        intCH = 19
-        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intCH)
+        iDevCode = DoCnvRcvDevCode2DeviceCode(bytReceiveBuffer(18))
+        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 19)
         ' Caps the reply at 1024 words.
         If (intNum > 1024) Then intNum = 1024
         ' The reply starts with the length field, the end code plus two bytes a word, low byte
@@ -243,10 +236,6 @@ Module ModMELSECQCommon
         Dim iDevCode As Integer
         Dim i As Integer
         Dim intNum As Integer
-        intAdr = 0
-        intData = 0
-        iDevCode = 0
-        intNum = 0
         '''50 00 00 FF FF 03 00 0C 00 10 00 01 14 00 00 D0 00 00 A8 01 00 01 00 
         '''50 00 00 FF FF 03 00 09 00 10 00 01 14 00 00 0A 00 00 A8 03 00 FF 
         '''50 00 00 FF FF 03 00 05 00 10 00 01 14 00 00 A8 01 00 AA 
@@ -282,20 +271,13 @@ Module ModMELSECQCommon
         Dim intNum As Integer
         Dim rtnVal As String
         Dim iDevCode As Integer
-        Dim intch As Integer
-        intch = 0
-        intAdr = 0
-        intNum = 0
         rtnVal = ""
 
-        intch = 4
         ' 1E layout: a three-byte address at 4, a two-byte device code at 8 compared directly with
         ' G_MelsecDevCode, and a count at 10.
-        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, intch)
-        intch = 8
-        iDevCode = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
-        intch = 10
-        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
+        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, 4)
+        iDevCode = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 8)
+        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 10)
         ' Caps the reply at 800 words. Unlike 3E, no count or status is placed before the data.
         If (intNum > 800) Then intNum = 800
 
@@ -311,18 +293,10 @@ Module ModMELSECQCommon
         Dim i As Integer
         Dim intNum As Integer
         Dim iDevCode As Integer
-        Dim intch As Integer
-        intch = 0
-        intAdr = 0
-        intData = 0
-        intNum = 0
 
-        intch = 4
-        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, intch)
-        intch = 8
-        iDevCode = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
-        intch = 10
-        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, intch)
+        intAdr = DoRet3ByteBinData_LittleEndian(bytReceiveBuffer, 4)
+        iDevCode = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 8)
+        intNum = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 10)
         ' The data words follow the 12-byte header.
         For i = 1 To intNum
             intData = DoRet2ByteBinData_LittleEndian(bytReceiveBuffer, 12 + (i - 1) * 2)

@@ -6,11 +6,8 @@ Module ModNTTLAB
     Public G_CALTEVEX_PLCBLEN As Integer = 800
 
     Public Function DoCALTEVEXRetPLCCommand_ReadB() As String
-        Dim ssDEV As String
-        ssDEV = ""
         ' Reads 800 words of B starting at address 512.
-        ssDEV = DoRetPLCComand_ReadDevice("B", G_CALTEVEX_PLCBADR_START, G_CALTEVEX_PLCBLEN)
-        Return ssDEV
+        Return DoRetPLCComand_ReadDevice("B", G_CALTEVEX_PLCBADR_START, G_CALTEVEX_PLCBLEN)
     End Function
 
     Public Function DoRetPLCComand_ReadDevice(ByVal sKIGOU As String, ByVal intAdr As Integer, ByVal intReadLen As Integer) As String

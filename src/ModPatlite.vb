@@ -326,8 +326,6 @@ Module ModPatlite
     End Function
 
     Public Function DoPatlite_RetWRCmd_PNS(ByVal intR As Integer, ByVal intY As Integer, ByVal intG As Integer, ByVal intB As Integer, ByVal intW As Integer, ByVal intBuzzer As Integer) As String
-        Dim intW1 As Integer = 0
-        Dim intUnit As Integer = 1
         Dim stRet As String
 
         ' Each value is written as-is in hex, so callers must pass 0-255. A larger value adds

@@ -89,8 +89,6 @@ Module ModProcess
 
             Process.Start(info)
         Catch ex As Exception
-            Dim sx As String
-            sx = ex.Message
         End Try
 
     End Sub
@@ -118,8 +116,6 @@ Module ModProcess
             sRet = sRet.Replace(vbCr & vbCrLf, ControlChars.Lf)
 
         Catch ex As System.Exception
-            Dim sx As String
-            sx = ex.Message
             ' Any start or read failure returns "", which callers treat as an empty result.
             sRet = ""
         End Try
@@ -132,7 +128,7 @@ Module ModProcess
         Dim proc As New Process
         proc.StartInfo.FileName = sProcName
         proc.StartInfo.Arguments = """" & sArg & """"
-        Dim bResult As Boolean = proc.Start()
+        proc.Start()
 
     End Sub
 
