@@ -219,7 +219,7 @@ Partial Public Class FrmMain
             Case GC_MCPROTOCOL_4E
             Case GC_KYPROTOCOL_KEYENCE
             Case Else
-                cmbSendData.Text = DoMELSECQ_RetReadDCmd(Loc_DeviceWordREAD, C_MAX_ADDLINE, 12)
+                cmbSendData.Text = DoMELSECQ_RetReadDCmd(Loc_DeviceWordREAD, GC_DORTATRO_READADR, GC_DORTATRO_READLEN)
         End Select
 
         iONOFF = 1

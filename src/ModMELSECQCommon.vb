@@ -196,8 +196,8 @@ Module ModMELSECQCommon
     Public Sub DoMelsecDataClear()
         Loc_bytPLCdataLen = 0
         Dim ii As Integer
-        ' Clears indexes 0 to 2049, so Loc_bytPLCdata must be sized to at least that bound.
-        For ii = 0 To 2049
+        ' Clears every index of Loc_bytPLCdata, 0 to 2049.
+        For ii = 0 To C_PLCdataMax + 1
             Loc_bytPLCdata(ii) = 0
         Next
     End Sub
@@ -316,7 +316,7 @@ Module ModMELSECQCommon
             If iDevCode = iMelsecD Then
                 ' Only a 32-word window starting at intStartDevNoRD is backed by data. Other
                 ' addresses, or a different device, read as "0000".
-                If iAddr < .intStartDevNoRD Or iAddr >= .intStartDevNoRD + 32 Then
+                If iAddr < .intStartDevNoRD Or iAddr >= .intStartDevNoRD + GC_PLCMEMR_NUM Then
                     rtnVal = "0000"
                 Else
                     ' The data array is 1-based: with a start of 100, address 105 reads element 6.
@@ -339,7 +339,7 @@ Module ModMELSECQCommon
             If iDevCode = iMelsecD Then
                 ' The write window is 16 words. Writes outside it, or to another device, are
                 ' dropped without error.
-                If iAddr < .intStartDevNoWR Or iAddr >= .intStartDevNoWR + 16 Then
+                If iAddr < .intStartDevNoWR Or iAddr >= .intStartDevNoWR + GC_PLCMEMW_NUM Then
                     Exit Sub
                 End If
                 .intPLCMEMWR_Data(iAddr - .intStartDevNoWR + 1) = iData
@@ -376,11 +376,11 @@ Module ModMELSECQCommon
 
         rtnVal = ""
         Select Case G_PROTOCOLSelect
-            Case 1
+            Case GC_MCPROTOCOL_3E
                 rtnVal = DoRet3EFRAMEHEAD()
-            Case 2
+            Case GC_MCPROTOCOL_4E
                 rtnVal = DoRet4EFRAMEHEAD()
-            Case 3
+            Case GC_KYPROTOCOL_KEYENCE
 
         End Select
         Return rtnVal
@@ -500,7 +500,7 @@ Module ModMELSECQCommon
         'EX:引数にM(内部リレー)がはいったとき　&H4D20 リターン
         '----------------------------------------------------------------------------------------------------------
         Dim rtnVal As Integer
-        rtnVal = &H4420
+        rtnVal = G_MelsecDevCodeDefault
         Dim iHexCode As String
         ' Hex() gives uppercase digits without a leading zero, so a table code below &H10 could
         ' never match.

@@ -110,20 +110,20 @@ Module ModPatlite
 
             Select Case intRYG
                 Case 1
-                    Call UPT_Ctrl.UPT_SetTower(1, 0, 0, 0, 0)
-                    Call UPT_Ctrl.UPT_SetBuzEx(1, 0, 21, 59)
+                    Call UPT_Ctrl.UPT_SetTower(ON_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC)
+                    Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
                 Case 2
-                    Call UPT_Ctrl.UPT_SetTower(0, 1, 0, 0, 0)
-                    Call UPT_Ctrl.UPT_SetBuzEx(1, 0, 21, 59)
+                    Call UPT_Ctrl.UPT_SetTower(OFF_STATIC, ON_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC)
+                    Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
                 Case 3
-                    Call UPT_Ctrl.UPT_SetTower(0, 0, 1, 0, 0)
-                    Call UPT_Ctrl.UPT_SetBuzEx(1, 0, 21, 59)
+                    Call UPT_Ctrl.UPT_SetTower(OFF_STATIC, OFF_STATIC, ON_STATIC, OFF_STATIC, OFF_STATIC)
+                    Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
                 Case Else
-                    Call UPT_Ctrl.UPT_SetTower(0, 0, 0, 0, 0)
-                    Call UPT_Ctrl.UPT_SetBuzEx(0, 0, 21, 59)
+                    Call UPT_Ctrl.UPT_SetTower(OFF_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC)
+                    Call UPT_Ctrl.UPT_SetBuzEx(OFF_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
             End Select
 
@@ -176,8 +176,8 @@ Module ModPatlite
             Call MsgBox(sVerX)
 
             ''------ red
-            Call UPT_Ctrl.UPT_SetTower(1, 0, 0, 0, 1)
-            Call UPT_Ctrl.UPT_SetBuzEx(1, 0, 21, 59)
+            Call UPT_Ctrl.UPT_SetTower(ON_STATIC, OFF_STATIC, OFF_STATIC, OFF_STATIC, ON_STATIC)
+            Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
             System.Threading.Thread.Sleep(700)
 
@@ -186,8 +186,8 @@ Module ModPatlite
             ' The 300 ms gap after the reset leaves the tower dark between patterns.
             System.Threading.Thread.Sleep(300)
 
-            Call UPT_Ctrl.UPT_SetTower(0, 1, 0, 1, 0)
-            Call UPT_Ctrl.UPT_SetBuzEx(1, 0, 21, 59)
+            Call UPT_Ctrl.UPT_SetTower(OFF_STATIC, ON_STATIC, OFF_STATIC, ON_STATIC, OFF_STATIC)
+            Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 0, BUZ_PITCH1, BUZ_PITCH_DFLT)
 
             System.Threading.Thread.Sleep(700)
 
@@ -195,8 +195,8 @@ Module ModPatlite
 
             System.Threading.Thread.Sleep(300)
 
-            Call UPT_Ctrl.UPT_SetTower(0, 0, 1, 0, 0)
-            Call UPT_Ctrl.UPT_SetBuzEx(1, 1, 33, 59)
+            Call UPT_Ctrl.UPT_SetTower(OFF_STATIC, OFF_STATIC, ON_STATIC, OFF_STATIC, OFF_STATIC)
+            Call UPT_Ctrl.UPT_SetBuzEx(ON_STATIC, 1, BUZ_PITCH13, BUZ_PITCH_DFLT)
 
             ' The last pattern is set and the device is closed without a reset.
             Call UPT_Ctrl.UPT_Close()

@@ -40,7 +40,7 @@ Module ModTCPCmd
         End If
         ' Reply data starts after 2 leading bytes and a 9-byte header, the same 11 that
         ' DoAnalyzeCheckAllReceived counts.
-        intTemp = intTemp + 11    'ヘッダーセット番
+        intTemp = intTemp + GC_3E_HeaderLength    'ヘッダーセット番
 
         ' An out-of-range address returns 0, the same as a stored zero, so a caller cannot tell
         ' the two apart.
@@ -71,7 +71,7 @@ Module ModTCPCmd
         End If
 
         '全体長は先頭の２バイト＋ヘッダー9byte+データ
-        If intLen < 11 + intDataALLLen Then
+        If intLen < GC_3E_HeaderLength + intDataALLLen Then
             ' The header is valid, but fewer bytes have arrived than it announces.
             Return -2
         End If
@@ -87,7 +87,7 @@ Module ModTCPCmd
         Dim intRet As Integer = -1   '-1応答コードまでしか受信していない
 
         ' Eleven bytes are needed before the length at 7–8 and the end code at 9–10 can be read.
-        If intLen < 11 Then  '応答コードまでしか届いていない
+        If intLen < GC_3E_HeaderLength Then  '応答コードまでしか届いていない
             Return -1
         End If
 
