@@ -272,22 +272,22 @@ Module ModKV_L20V
         VL = VL And &HFFFF
         VH = VH And &HFFFF
         Select Case intDevFmtNo
-            Case 1 '   888Dev = KeyenceFmt_U '"U" 00000～65535の10進数(5桁)
+            Case 1 '   Dev = KeyenceFmt_U '"U" 00000～65535の10進数(5桁)
                 ans2 = VL
-            Case 2 '   888Dev = KeyenceFmt_S '"S" -32768～+32767の10進数(5桁)
+            Case 2 '   Dev = KeyenceFmt_S '"S" -32768～+32767の10進数(5桁)
                 ans2 = VL
                 If ans2 > 32767 Then ans2 = ans2 - 65536
-            Case 3 '   888Dev = KeyenceFmt_D '"D" 00000000～4294967295の10進数(10桁)
+            Case 3 '   Dev = KeyenceFmt_D '"D" 00000000～4294967295の10進数(10桁)
                 ans2 = VL << 16
                 ans2 = ans2 And &HFFFF0000
                 ans2 = ans2 Or VH
-            Case 4 '   888Dev = KeyenceFmt_L '"L" 4000000000～+2147483647の10進数(10桁)
+            Case 4 '   Dev = KeyenceFmt_L '"L" 4000000000～+2147483647の10進数(10桁)
                 ans2 = VL << 16
                 ans2 = ans2 And &HFFFF0000
                 ans2 = ans2 Or VH
-            Case 5 '   888Dev = KeyenceFmt_H '"H" 0000～FFFF の16進数(4桁)
+            Case 5 '   Dev = KeyenceFmt_H '"H" 0000～FFFF の16進数(4桁)
                 ans2 = VL
-            Case Else '(Wirey_B888以外)
+            Case Else '"B" 0/1(1桁) 接点用
                 Dim maskpata As Integer = 1
                 If ixb > 0 Then
                     maskpata = maskpata << ixb
@@ -323,7 +323,7 @@ Module ModKV_L20V
                 VH = valTemp And &HFFFF
             Case 5 '   Dev = KeyenceFmt_H '"H" 0000～FFFF の16進数(4桁)               */
                 VL = Val("&H" & sVal)
-            Case Else '(Wirey_L888以外)
+            Case Else '"B" 0/1(1桁) 接点用
                 maskPata = 1
                 If ixb > 0 Then
                     maskPata = maskPata << ixb
@@ -533,7 +533,7 @@ Module ModKV_L20V
             Case 6 '"B" '"B" 0/1(1桁) 接点用
                 If intRegVal <> 0 Then intRegVal = 1
                 sAns = intRegVal.ToString()
-            Case Else '(Wirey_B888以外)
+            Case Else '(U,S,D,L,H,B以外)
                 sAns = intRegVal.ToString("00000")
         End Select
         Return sAns
