@@ -821,10 +821,10 @@ Partial Public Class FrmMain
 
     Private Sub DoTCPOpen2()
 
-        G_TCPIPAdr2 = txtIPAddress.Text
-        G_TCPPort2 = Val(txtPortNo2.Text)
+        Loc_TCPIPAdr2 = txtIPAddress.Text
+        Loc_TCPPort2 = Val(txtPortNo2.Text)
 
-        If (G_TCPOpenFlag2 = 1) Then
+        If (Loc_TCPOpenFlag2 = 1) Then
             DoTCPClose2()
         End If
 
@@ -832,11 +832,11 @@ Partial Public Class FrmMain
         Try
             Loc_objTcpClient2 = New System.Net.Sockets.TcpClient
 
-            Loc_objTcpClient2.Connect(G_TCPIPAdr2, G_TCPPort2)
+            Loc_objTcpClient2.Connect(Loc_TCPIPAdr2, Loc_TCPPort2)
             ' The stream is fetched lazily on the first send after a connect.
             Loc_objNetStream2 = Nothing
 
-            G_TCPOpenFlag2 = 1
+            Loc_TCPOpenFlag2 = 1
 
             tmrTCPClient.Interval = C_MAX_ADDLINE
             tmrTCPClient.Enabled = True
@@ -852,7 +852,7 @@ Partial Public Class FrmMain
 
         tmrTCPClient.Enabled = False
 
-        If (G_TCPOpenFlag2 = 0) Then
+        If (Loc_TCPOpenFlag2 = 0) Then
             DoDispText("<DoTCPClose2>----HasBeenClosed")
             Exit Sub
         End If
@@ -868,14 +868,14 @@ Partial Public Class FrmMain
 
         End Try
 
-        G_TCPOpenFlag2 = 0
+        Loc_TCPOpenFlag2 = 0
     End Sub
 
     Private Sub DoTCP_DataReceive2()
         Dim nReadCnt As Integer
         Dim sPLCData As String
 
-        If (G_TCPOpenFlag2 = 0) Then Exit Sub
+        If (Loc_TCPOpenFlag2 = 0) Then Exit Sub
 
         Try
             While True
@@ -937,11 +937,11 @@ Partial Public Class FrmMain
         ' 0 means success; only the Catch block sets -1.
         nRet = 0
 
-        If (G_TCPOpenFlag2 <> 0) Then
+        If (Loc_TCPOpenFlag2 <> 0) Then
             If (Loc_objTcpClient2.Connected = False) Then DoTCPClose2()
         End If
 
-        If (G_TCPOpenFlag2 = 0) Then
+        If (Loc_TCPOpenFlag2 = 0) Then
             Dim nToryCnt As Integer
 
             ' Connect is synchronous, so the flag is already 1 on success; the DoEvents loop only
@@ -949,7 +949,7 @@ Partial Public Class FrmMain
             DoTCPOpen2()
             For nToryCnt = 1 To 10000
                 My.Application.DoEvents()
-                If (G_TCPOpenFlag2 = 1) Then Exit For
+                If (Loc_TCPOpenFlag2 = 1) Then Exit For
             Next
             My.Application.DoEvents()
         End If
@@ -1007,17 +1007,17 @@ Partial Public Class FrmMain
         Dim nRet As Integer
         nRet = 0
 
-        If (G_TCPOpenFlag2 <> 0) Then
+        If (Loc_TCPOpenFlag2 <> 0) Then
             If (Loc_objTcpClient2.Connected = False) Then DoTCPClose2()
         End If
 
-        If (G_TCPOpenFlag2 = 0) Then
+        If (Loc_TCPOpenFlag2 = 0) Then
             Dim nToryCnt As Integer
 
             DoTCPOpen2()
             For nToryCnt = 1 To 10000
                 My.Application.DoEvents()
-                If (G_TCPOpenFlag2 = 1) Then Exit For
+                If (Loc_TCPOpenFlag2 = 1) Then Exit For
             Next
             My.Application.DoEvents()
         End If

@@ -128,12 +128,12 @@ Partial Public Class FrmMain
 
     Const C_EVENT1 As String = "#EVENT1#" 'TCPListen待ちイベント
 
-    Dim G_TCPOpenFlag2 As Integer = 0 'TCPClientの接続
+    Dim Loc_TCPOpenFlag2 As Integer = 0 'TCPClientの接続
     ''' <summary>
     ''' The address starts as Nothing and the port as 0 until they are set.
     ''' </summary>
-    Dim G_TCPIPAdr2 As String
-    Dim G_TCPPort2 As Integer
+    Dim Loc_TCPIPAdr2 As String
+    Dim Loc_TCPPort2 As Integer
     Dim Loc_objTcpClient2 As System.Net.Sockets.TcpClient = Nothing
     Dim Loc_objNetStream2 As System.Net.Sockets.NetworkStream = Nothing
     ''' <summary>

@@ -194,11 +194,11 @@ Module ModMELSECQCommon
     End Sub
 
     Public Sub DoMelsecDataClear()
-        Loc_bytPLCdataLen = 0
+        G_bytPLCdataLen = 0
         Dim ii As Integer
-        ' Clears every index of Loc_bytPLCdata, 0 to 2049.
+        ' Clears every index of G_bytPLCdata, 0 to 2049.
         For ii = 0 To C_PLCdataMax + 1
-            Loc_bytPLCdata(ii) = 0
+            G_bytPLCdata(ii) = 0
         Next
     End Sub
 

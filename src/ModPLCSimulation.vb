@@ -7,9 +7,9 @@ Option Explicit On
 ''' </summary>
 Module ModPLCSimulation
     
-    Private G_TCPOpenFlag As Integer
-    Private G_SendIP As String
-    Private G_SendPortNo As Integer
+    Private Loc_TCPOpenFlag As Integer
+    Private Loc_SendIP As String
+    Private Loc_SendPortNo As Integer
 
     Public Const GC_DORTATRO_READREG As String = "D "
     Public Const GC_DORTATRO_READADR As Integer = 100

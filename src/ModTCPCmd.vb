@@ -13,8 +13,8 @@ Module ModTCPCmd
     ''' Two bytes past C_PLCdataMax, so the 2-byte read in DoPLCGetDataSub at its highest allowed
     ''' start, 2047, stays inside the array.
     ''' </summary>
-    Public Loc_bytPLCdata(C_PLCdataMax + 1) As Byte   '固定長をセットしたデータ用の配列
-    Public Loc_bytPLCdataLen As Integer = 0     '上の実際値
+    Public G_bytPLCdata(C_PLCdataMax + 1) As Byte   '固定長をセットしたデータ用の配列
+    Public G_bytPLCdataLen As Integer = 0     '上の実際値
 
     Private intBuf(6) As Integer
 
@@ -26,7 +26,7 @@ Module ModTCPCmd
         Dim intPLCADRMIN As Integer = 0
 
 
-        ' Turns an address into a byte offset in Loc_bytPLCdata: address \ 8 plus the 11 leading
+        ' Turns an address into a byte offset in G_bytPLCdata: address \ 8 plus the 11 leading
         ' reply bytes. Address 100 gives 12 + 11 = 23, so the value is read from offset 23.
         intTemp = intPLCAdr - intPLCADRMIN 'この前にPLCADRの上4ケタ（100のような場所は）保持している。
 
@@ -48,7 +48,7 @@ Module ModTCPCmd
             Return 0
         End If
 
-        intRet = DoRet2ByteBinData_LittleEndian(Loc_bytPLCdata, intTemp)
+        intRet = DoRet2ByteBinData_LittleEndian(G_bytPLCdata, intTemp)
 
         Return intRet
 
